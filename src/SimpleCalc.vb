@@ -239,7 +239,7 @@ Public Class SimpleCalc
 
             ' Entry 0 stays empty (auto) and entry 1 is white for plain text. The loop adds
             ' MAXCOLOR + 1 = 21 random colours as entries 2 to 22, and they change on each launch.
-            Dim ab As String = "{\colortbl; \red255\green255\blue255;"
+            Dim ab As String = "{\colortbl;\red255\green255\blue255;"
 
             Dim d As Color
             For i = 0 To MAXCOLOR
@@ -1776,7 +1776,7 @@ Public Class SimpleCalc
     End Sub
 
     Private Sub PictureBox3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox3.Click
-
+        CheckBox2.Checked = Not CheckBox2.Checked
     End Sub
 
     Private Sub PictureBox3_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox3.MouseEnter
@@ -1784,7 +1784,7 @@ Public Class SimpleCalc
     End Sub
 
     Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox4.Click
-
+        CheckBox3.Checked = Not CheckBox3.Checked
     End Sub
 
     Private Sub PictureBox4_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox4.MouseEnter
@@ -1792,7 +1792,7 @@ Public Class SimpleCalc
     End Sub
 
     Private Sub PictureBox5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox5.Click
-
+        CheckBox1.Checked = Not CheckBox1.Checked
     End Sub
 
     Private Sub PictureBox5_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox5.MouseEnter
