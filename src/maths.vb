@@ -455,7 +455,9 @@ notthering:
         'special characters
         text = text.Replace(vbLf, "")
         ' "e" is replaced before ToLower, so an upper-case "E" still marks scientific notation.
-        ' "E-" must be handled before "E" so that the exponent sign is kept.
+        ' "E-" must be handled before "E" so that the exponent sign is kept. "sec" goes first
+        ' because it holds an "e".
+        text = text.Replace("sec", ",v")
         text = text.Replace("e", "2.71828183")
         text = text.Replace("E-", ",&")
         text = text.Replace("E", ",?")
@@ -471,7 +473,6 @@ notthering:
         text = text.Replace("cos", ",c")
         text = text.Replace("sin", ",s")
         text = text.Replace("tan", ",t")
-        text = text.Replace("sec", ",v")
         text = text.Replace("csc", ",b")
         text = text.Replace("cot", ",n")
         text = text.Replace("abs", ",a")
@@ -787,6 +788,7 @@ notthere:
 #Region "special Char"
         'special characters
         text = text.Replace(vbLf, "")
+        text = text.Replace("sec", ",v")
         text = text.Replace("e", "2.71828183")
         text = text.Replace("E-", ",&")
         text = text.Replace("E", ",?")
@@ -800,7 +802,6 @@ notthere:
         text = text.Replace("cos", ",c")
         text = text.Replace("sin", ",s")
         text = text.Replace("tan", ",t")
-        text = text.Replace("sec", ",v")
         text = text.Replace("csc", ",b")
         text = text.Replace("cot", ",n")
         text = text.Replace("abs", ",a")
