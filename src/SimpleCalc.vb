@@ -251,7 +251,7 @@ Public Class SimpleCalc
             colorstring = ab
             ' The saved document still carries the previous table. Swapping it (from "{\colortb"
             ' up to the first ";}") keeps every \cfN index valid.
-            Question.Rtf = Question.Rtf.Replace(ThingsInside("{\colortb", ";}", Question.Rtf, True), colorstring)
+            Question.Rtf = ReadRtf().Replace(ThingsInside("{\colortb", ";}", ReadRtf(), True), colorstring)
 
 
             Question.Select(My.Settings.Selectionstart, My.Settings.Selectionlength)
@@ -307,7 +307,7 @@ Public Class SimpleCalc
         Else
             My.Settings.Fraction = False
         End If
-        My.Settings.LastTime = Question.Rtf
+        My.Settings.LastTime = ReadRtf()
         My.Settings.Selectionlength = Question.SelectionLength
         My.Settings.Selectionstart = Question.SelectionStart
         My.Settings.y = y
@@ -1367,7 +1367,7 @@ Public Class SimpleCalc
             Dim IndexToRestore As Integer = Question.SelectionStart
             Dim order As Double = Question.ZoomFactor
             Dim t As String
-            t = Question.Rtf
+            t = ReadRtf()
             Dim i As Integer
             Dim s2 As String = ""
             Dim s1 As String
@@ -1466,7 +1466,7 @@ Public Class SimpleCalc
                 ' Line segments get \cf1 after their \par, and any \cf0 becomes \cf1, so each new
                 ' line starts white. The header segment, which holds \pard, is left alone.
                 If s1.Contains(nl) And Not s1.Contains("\pard") Then
-                    s1 = s1.Replace(nl, "\par\cf1")
+                    s1 = s1.Replace(nl, "\par\cf1 ")
                     s1 = s1.Replace("\cf0", "\cf1")
                 End If
 
@@ -1475,7 +1475,7 @@ Public Class SimpleCalc
             End While
             ' Puts this session's colorstring in place of the table, so the indexes above map to
             ' the current colours.
-            s2 = s2.Replace(Me.ThingsInside("{\colortb", ";}", Question.Rtf, True), colorstring)
+            s2 = s2.Replace(Me.ThingsInside("{\colortb", ";}", ReadRtf(), True), colorstring)
             Question.Rtf = s2
 
             Question.SelectionStart = IndexToRestore
@@ -1493,6 +1493,19 @@ Public Class SimpleCalc
         DoingBlankets = False
         Question.Focus()
     End Sub
+    ''' <summary>
+    ''' Question.Rtf in a form that Question reads back as it was. Mono's RichTextBox writes a
+    ''' character above \'FF as \' and all its hex digits, so π (\'3C0) and √ (\'221A) come back
+    ''' as "&lt;0" and ""1A"; and it leaves the colour table out when all the text has the fore
+    ''' colour, which ThingsInside needs; and after Ctrl+F1 at the end it can leave out the \par
+    ''' that ends the last line, which RefreshPath would then drop with all that follows it.
+    ''' </summary>
+    Function ReadRtf() As String
+        Dim rtf As String = Question.Rtf.Replace("\'3C0", "\u960?").Replace("\'221A", "\u8730?")
+        If Not rtf.Contains("{\colortb") Then rtf = rtf.Replace("{\*\generator", colorstring & "{\*\generator")
+        If Not rtf.Contains(nl & Environment.NewLine & "}") Then rtf = rtf.Insert(rtf.LastIndexOf("}"), nl & Environment.NewLine)
+        Return rtf
+    End Function
     Sub FindRoots(ByVal cachecompute As String, ByVal rootcount As Integer, ByVal LB As Double, ByVal UB As Double, ByVal IterationCount As Integer)
         m.ReturnFraction = False
 
