@@ -1764,6 +1764,12 @@ Public Class SimpleCalc
     End Sub
 
     Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
+        ' Mono's Process.Start gives up on a URL even where it finds xdg-open, so on Linux
+        ' xdg-open is started by name.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", "http://www.facebook.com/pages/Sample-Page/100000000000")
+            Return
+        End If
         Process.Start("http://www.facebook.com/pages/Sample-Page/100000000000")
     End Sub
 
