@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports calc
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -28,11 +29,11 @@ Public MustInherit Class CalcTest
     End Sub
 
     ''' <summary>
-    ''' Puts line on the sheet with the caret at its end, which evaluates it.
+    ''' Types line on a new sheet, leaving the caret at its end, which evaluates it.
     ''' </summary>
     Protected Sub TypeLine(ByVal line As String)
-        f.Question.Text = line
-        f.Question.Select(line.Length, 0)
+        f.NewFile()
+        f.Question.SelectedText = line
         Pump()
     End Sub
 
@@ -46,6 +47,23 @@ Public MustInherit Class CalcTest
         End While
         Return f.answer.Text
     End Function
+
+    ''' <summary>
+    ''' Raises an event of a control the way Windows Forms does, through its protected On* method:
+    ''' Raise(f.PictureBox7, "OnClick", EventArgs.Empty) runs the handlers of PictureBox7.Click.
+    ''' </summary>
+    Protected Sub Raise(ByVal target As Control, ByVal onMethod As String, ByVal e As EventArgs)
+        Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        target.GetType().GetMethod(onMethod, flags, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+        Pump()
+    End Sub
+
+    ''' <summary>
+    ''' A key-down in the sheet, as the program receives it: Press(Keys.Control Or Keys.Enter).
+    ''' </summary>
+    Protected Sub Press(ByVal key As Keys)
+        Raise(f.Question, "OnKeyDown", New KeyEventArgs(key))
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If f IsNot Nothing AndAlso Not f.IsDisposed Then f.Close()
