@@ -200,6 +200,9 @@ Public Class SimpleCalc
                 ListView1.Items(Count).ToolTipText = My.Settings.FormulaCollection(Count)
                 Count = Count + 1
             End While
+            ' Mono sizes the list's items when one is added, from its first text, Count; EndUpdate
+            ' sizes them again for the texts set since.
+            ListView1.EndUpdate()
 
             ' Only the top-left corner is checked, so a position saved on a detached monitor is
             ' ignored.
@@ -754,6 +757,8 @@ Public Class SimpleCalc
                 ListView1.Items(Index).EnsureVisible()
             End If
         End If
+        ' As in me_Load, EndUpdate sizes the items for their texts under Mono.
+        ListView1.EndUpdate()
         Try
             Dim indextostay As Integer
 

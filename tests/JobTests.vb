@@ -7,6 +7,15 @@ Imports calc
 Public Class JobTests
     Inherits CalcTest
 
+    ''' <summary>
+    ''' The list draws item index wide enough for its whole text.
+    ''' </summary>
+    Private Sub AssertWholeTextShows(ByVal index As Integer)
+        Dim item As ListViewItem = f.ListView1.Items(index)
+        Dim width As Integer = TextRenderer.MeasureText(item.Text, f.ListView1.Font, Drawing.Size.Empty, TextFormatFlags.NoPadding).Width
+        Assert.InRange(f.ListView1.GetItemRect(index).Width, width, Integer.MaxValue)
+    End Sub
+
     <Fact>
     Public Sub FirstStartShowsAnEmptySheet()
         Start()
@@ -31,6 +40,7 @@ Public Class JobTests
         Assert.Equal(caret, f.Question.SelectionStart)
         Assert.Equal("S0 : 7", f.ListView1.Items(0).Text)
         Assert.Equal("3+4", f.ListView1.Items(0).ToolTipText)
+        AssertWholeTextShows(0)
         Assert.True(f.CheckBox2.Checked)
         TypeLine("2*y")
         Assert.Equal("10", f.answer.Text)
@@ -130,6 +140,7 @@ Public Class JobTests
         Press(Keys.Control Or Keys.Enter)
         Assert.Equal("S0 : 25", f.ListView1.Items(0).Text)
         Assert.Equal("5*5", f.ListView1.Items(0).ToolTipText)
+        AssertWholeTextShows(0)
         TypeLine("quad(1,-3,2)")
         Press(Keys.Control Or Keys.S)
         Assert.Equal(3, f.ListView1.Items.Count)
