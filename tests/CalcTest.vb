@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports calc
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

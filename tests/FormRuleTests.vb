@@ -1,6 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports calc
-
 ''' <summary>
 ''' The rules of the form's own helpers that the jobs rest on: the error path, saving and using
 ''' answers, auto-completion, Backspace, the bracket limit, Enter and the F9 hook.

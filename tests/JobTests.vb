@@ -1,6 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports calc
-
 ''' <summary>
 ''' One short test a job of the calculator, through the form as the program shows it.
 ''' </summary>

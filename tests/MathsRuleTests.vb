@@ -1,5 +1,3 @@
-Imports calc
-
 ''' <summary>
 ''' The rules of the evaluator and the root finder in maths.vb that the jobs rest on.
 ''' </summary>
