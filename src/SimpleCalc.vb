@@ -1499,11 +1499,13 @@ Public Class SimpleCalc
         Question.Focus()
     End Sub
     ''' <summary>
-    ''' Question.Rtf in a form that Question reads back as it was. Mono's RichTextBox writes a
-    ''' character above \'FF as \' and all its hex digits, so π (\'3C0) and √ (\'221A) come back
-    ''' as "&lt;0" and ""1A"; and it leaves the colour table out when all the text has the fore
-    ''' colour, which ThingsInside needs; and after Ctrl+F1 at the end it can leave out the \par
-    ''' that ends the last line, which RefreshPath would then drop with all that follows it.
+    ''' Question.Rtf in a form that Question reads back as it was. Under Mono:
+    ''' - π and √ are written as \'3C0 and \'221A (\' with all the hex digits), which read back as
+    '''   "&lt;0" and a quote and "1A"; they become \u escapes.
+    ''' - the colour table, which ThingsInside needs, is left out when all the text has the fore
+    '''   colour; this session's table goes in.
+    ''' - after Ctrl+F1 at the end, the \par that ends the last line can be left out, and RefreshPath
+    '''   would drop that line with the rest after its last \par; the \par goes back.
     ''' </summary>
     Function ReadRtf() As String
         Dim rtf As String = Question.Rtf.Replace("\'3C0", "\u960?").Replace("\'221A", "\u8730?")
