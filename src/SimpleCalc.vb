@@ -1480,7 +1480,7 @@ Public Class SimpleCalc
             End While
             ' Puts this session's colorstring in place of the table, so the indexes above map to
             ' the current colours.
-            s2 = s2.Replace(Me.ThingsInside("{\colortb", ";}", ReadRtf(), True), colorstring)
+            s2 = s2.Replace(Me.ThingsInside("{\colortb", ";}", t, True), colorstring)
             Question.Rtf = s2
 
             Question.SelectionStart = IndexToRestore

@@ -8,14 +8,13 @@ Public MustInherit Class CalcTest
 
     Protected f As SimpleCalc
 
-    Protected Function Start(Optional ByVal fresh As Boolean = True) As SimpleCalc
+    Protected Sub Start(Optional ByVal fresh As Boolean = True)
         If fresh Then Global.calc.My.MySettings.Default.Reset()
         f = New SimpleCalc
         f.Show()
         f.Activate()
         Pump()
-        Return f
-    End Function
+    End Sub
 
     Protected Sub Pump(Optional ByVal ms As Integer = 50)
         Dim t As DateTime = DateTime.Now
