@@ -126,7 +126,8 @@ Public Class SimpleCalc
 
         If Me.Focused Or Question.Focused Then
             CacheCompute = ReadThisLine()
-            If (CacheCompute.Contains("=") Or CacheCompute.Contains(">") Or CacheCompute.Contains("<")) Then
+            ' A derivative's "d(...,x=...)" holds an "=" but is answered live, in Question_SelectionChanged.
+            If (CacheCompute.Contains("=") Or CacheCompute.Contains(">") Or CacheCompute.Contains("<")) And Not CacheCompute.Contains("d(") Then
                 If (LastStr = ReadThisLine()) Then Return
                 LastStr = ReadThisLine()
                 m.PauseNow = True

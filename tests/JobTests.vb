@@ -93,6 +93,7 @@ Public Class JobTests
     Public Sub DerivativeAndItsF2Template()
         Start()
         TypeLine("d(x^2,x=3)")
+        Pump(1500)
         Assert.Equal("6", f.answer.Text)
         TypeLine("")
         Press(Keys.F2)
