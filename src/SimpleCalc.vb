@@ -126,8 +126,8 @@ Public Class SimpleCalc
 
         If Me.Focused Or Question.Focused Then
             CacheCompute = ReadThisLine()
-            ' A derivative's "d(...,x=...)" holds an "=" but is answered live, in Question_SelectionChanged.
-            If (CacheCompute.Contains("=") Or CacheCompute.Contains(">") Or CacheCompute.Contains("<")) And Not CacheCompute.Contains("d(") Then
+            ' A derivative's "d(...,x=...)" and a "y=..." line hold an "=" but are answered live, in Question_SelectionChanged.
+            If (CacheCompute.Contains("=") Or CacheCompute.Contains(">") Or CacheCompute.Contains("<")) And Not CacheCompute.Contains("d(") And Not CacheCompute.Trim.StartsWith("y=") Then
                 If (LastStr = ReadThisLine()) Then Return
                 LastStr = ReadThisLine()
                 m.PauseNow = True

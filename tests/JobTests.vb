@@ -105,6 +105,7 @@ Public Class JobTests
     Public Sub YIsSetOnOneLineAndUsedOnAnother()
         Start()
         TypeLine("y=5")
+        Pump(1500)
         Assert.Equal("Set y= 5", f.answer.Text)
         TypeLine("2*y")
         Assert.Equal("10", f.answer.Text)
