@@ -343,9 +343,11 @@ notthering:
         text = text.Replace("[-", "[0-")
         text = text.Replace(",-", ",0-")
         ' A negative factor after "*" or "/" becomes a multiplication by (0-1): "2*-3" turns into
-        ' "2*(0-1)*3" = -6.
+        ' "2*(0-1)*3" = -6. A negative exponent becomes a power of (0-1): "2^-3" turns into
+        ' "2^(0-1)^3" = (1/2)^3.
         text = text.Replace("*-", "*(0-1)*")
         text = text.Replace("/-", "*(0-1)/")
+        text = text.Replace("^-", "^(0-1)^")
         text = text.Replace("+-", "-")
         text = text.Replace("-+", "-")
         text = text.Replace("--", "+")
@@ -365,12 +367,11 @@ notthering:
             text = "(" & text
             s1As += 1
         End While
-        For k As Integer = 0 To text.Length - 1
-            ' Implicit multiplication before "(": "2(3)" becomes "2*(3)". Incrementing k skips the
-            ' inserted "*".
+        For k As Integer = text.Length - 1 To 0 Step -1
+            ' Implicit multiplication before "(": "2(3)" becomes "2*(3)". The loop runs from the
+            ' end, so an inserted "*" never moves a "(" that is still to be checked.
             If k > 0 AndAlso text(k) = "(" AndAlso LeftIsNumber(text, k, False) Then
                 text = text.Insert(k, "*")
-                k += 1
             End If
         Next
 
@@ -392,14 +393,16 @@ notthering:
         Dim num, diff As Double
         Dim number As Integer
         ' Each statistics call is replaced by its value before the postfix is built. Elements are
-        ' evaluated through Eva, which reuses Stack1 and Postfix; this happens before Postfix is
-        ' cleared and refilled below.
+        ' evaluated through Evaluate, which reuses Stack1 and Postfix; this happens before Postfix
+        ' is cleared and refilled below.
         While text.Contains("mean")
             LastIndex = 1
             maxstr = result("mean[", "]", text, LastIndex)
             data = maxstr.Split(",")
             num = data.Length
-            text = text.Replace("mean[" & maxstr & "]", CStr(sum(data) / num))
+            ' The signs were normalized above, so the mean goes in behind a 0, as "(0-2)" for -2
+            ' and "(02)" for 2, the way Max and Min return a negative value.
+            text = text.Replace("mean[" & maxstr & "]", "(0" & CStr(sum(data) / num) & ")")
         End While
 
         ' rms[3,4] = ((9+16)/2)^0.5 ≈ 3.5355.
@@ -537,9 +540,11 @@ notthere:
     ''' unary minus. str needs at least one element; Split always yields one.
     ''' </summary>
     Public Function Max(ByVal str() As String) As String
-        Dim max1 As Double = Eva(str(0), True)
+        Evaluate(str(0))
+        Dim max1 As Double = Math.Round(Evaluate_Postfix(), 9)
         For i As Integer = 1 To str.Length - 1
-            Dim n As Double = Eva(str(i), True)
+            Evaluate(str(i))
+            Dim n As Double = Math.Round(Evaluate_Postfix(), 9)
             If n > max1 Then max1 = n
         Next
         If max1 < 0 Then
@@ -550,9 +555,11 @@ notthere:
     End Function
 
     Public Function Min(ByVal str() As String) As String
-        Dim min1 As Double = Eva(str(0), True)
+        Evaluate(str(0))
+        Dim min1 As Double = Math.Round(Evaluate_Postfix(), 9)
         For i As Integer = 1 To str.Length - 1
-            Dim n As Double = Eva(str(i), True)
+            Evaluate(str(i))
+            Dim n As Double = Math.Round(Evaluate_Postfix(), 9)
             If n < min1 Then min1 = n
         Next
         If min1 < 0 Then
@@ -583,7 +590,8 @@ notthere:
     Public Function sum(ByVal value() As String) As Double
         Dim result As Double = 0
         For i As Integer = 0 To value.Length - 1
-            Dim n As Double = Eva(value(i))
+            Evaluate(value(i))
+            Dim n As Double = Math.Round(Evaluate_Postfix(), 9)
             result += n
         Next
         Return result
@@ -592,7 +600,8 @@ notthere:
     Public Function sumsq(ByVal value() As String, ByVal diff As String) As Double
         Dim result As Double = 0
         For i As Integer = 0 To value.Length - 1
-            Dim n As Double = Eva(value(i))
+            Evaluate(value(i))
+            Dim n As Double = Math.Round(Evaluate_Postfix(), 9)
             result += (n - CDbl(diff)) ^ 2
         Next
         Return result
@@ -715,7 +724,9 @@ notthere:
                 str = str.Insert(i, "*")
             End If
         Next
-        str = str.Replace(var, "(" & number.ToString & ")")
+        ' The value goes in without an exponent, which EvaSimple does not read: 1.2E-07 becomes
+        ' 0.00000012.
+        str = str.Replace(var, "(" & number.ToString("0.#########################") & ")")
         Me.EliminateNegativeSign(str)
         Return EvaSimple(str, False)
     End Function
@@ -758,6 +769,7 @@ notthere:
         text = text.Replace(",-", ",0-")
         text = text.Replace("*-", "*(0-1)*")
         text = text.Replace("/-", "*(0-1)/")
+        text = text.Replace("^-", "^(0-1)^")
         text = text.Replace("+-", "-")
         text = text.Replace("-+", "-")
         text = text.Replace("--", "+")
@@ -776,10 +788,9 @@ notthere:
 
         Me.EliminateNegativeSign(text)
 
-        For k As Integer = 0 To text.Length - 1
+        For k As Integer = text.Length - 1 To 0 Step -1
             If k > 0 AndAlso text(k) = "(" AndAlso LeftIsNumber(text, k, False) Then
                 text = text.Insert(k, "*")
-                k += 1
             End If
         Next
 
@@ -1159,7 +1170,7 @@ notthere:
             Dim firstoneadded As Boolean = True
             Dim stemp(), num As Double
             Dim f1 As Boolean
-            ReDim stemp(RootSet.Count)
+            ReDim stemp(RootSet.Count - 1)
             ' The bound is read once, so popping inside the loop still moves every root into
             ' stemp.
             For i As Integer = 0 To RootSet.Count - 1
@@ -1194,7 +1205,6 @@ notthere:
             Next
             Return Answer
         ElseIf _op = ">" Then
-            If RootSet.Count = 0 Then Return "Not solvable"
             Dim Answer As String = ""
             Dim firstoneadded As Boolean = True
             Dim stemp(), num As Double
@@ -1270,7 +1280,7 @@ notthere:
                         Dim lastfound As Integer = FindTheFurthestIndexOfRootWhichHasTheSameSign(i, SignsOfEachInterval)
 
                         If lastfound = SignsOfEachInterval.Length - 1 Then
-                            Answer = "x > " & data(i)
+                            Answer &= "x > " & data(i)
                         Else
                             Answer &= data(i) & " < x < " & data(lastfound + 1) & " or "
                         End If
@@ -1283,6 +1293,7 @@ notthere:
                 End If
             Next
             If Answer.EndsWith(" or ") Then Answer = Answer.Remove(Answer.Length - " or ".Length, " or ".Length)
+            If Answer = "" Then Return "Not solvable"
             Return Answer
         ElseIf _op = "<" Then
             Dim Answer As String = ""
@@ -1290,7 +1301,6 @@ notthere:
             ' logic. The field keeps the negated form afterwards.
             cs = "0-(" & cs & ")"
             Console.WriteLine(cs)
-            If RootSet.Count = 0 Then Return "Not solvable"
             Dim firstoneadded As Boolean = True
             Dim stemp(), num As Double
             Dim f1 As Boolean
@@ -1355,7 +1365,7 @@ notthere:
                         Dim lastfound As Integer = FindTheFurthestIndexOfRootWhichHasTheSameSign(i, SignsOfEachInterval)
 
                         If lastfound = SignsOfEachInterval.Length - 1 Then
-                            Answer = "x > " & data(i)
+                            Answer &= "x > " & data(i)
                         Else
                             Answer &= data(i) & " < x < " & data(lastfound + 1) & " or "
                         End If
@@ -1368,6 +1378,7 @@ notthere:
                 End If
             Next
             If Answer.EndsWith(" or ") Then Answer = Answer.Remove(Answer.Length - " or ".Length, " or ".Length)
+            If Answer = "" Then Return "Not solvable"
             Return Answer
         End If
     End Function

@@ -29,6 +29,7 @@ Public Class MathsRuleTests
         Assert.Equal("-3", Eva("-5+2"))
         Assert.Equal("5", Eva("2--3"))
         Assert.Equal("4", Eva("(-2)^2"))
+        Assert.Equal("0.125", Eva("2^-3"))
     End Sub
 
     <Fact>
@@ -38,6 +39,7 @@ Public Class MathsRuleTests
         Assert.Equal("2", Eva("(1)(2)"))
         Assert.Equal("1", Eva("2sin(30)"))
         Assert.Equal("6.2831853", Eva("2π"))
+        Assert.Equal("8", Eva("2(1)+2(1)+2(1)+2(1)"))
     End Sub
 
     <Fact>
@@ -85,6 +87,7 @@ Public Class MathsRuleTests
         Assert.Equal("-2", Eva("min[4,-2,3]"))
         Assert.Equal("9", Eva("max[-1,-5]+10"))
         Assert.Equal("4", Eva("mean[1,3]*2"))
+        Assert.Equal("-1", Eva("1+mean[-1,-3]"))
     End Sub
 
     <Fact>
@@ -94,6 +97,8 @@ Public Class MathsRuleTests
         Assert.Equal("3/4", m.Eva("0.75"))
         Assert.Equal("5/2", m.Eva("2.5"))
         Assert.Equal("3.14159265", m.Eva("π"))
+        Assert.Equal("3/4", m.Eva("mean[0.5,1]"))
+        Assert.Equal("1/2", m.Eva("max[0.5,0.25]"))
     End Sub
 
     Private Shared Function Solve(ByVal line As String, ByVal relation As String) As String
@@ -106,6 +111,9 @@ Public Class MathsRuleTests
     Public Sub EquationsLinearAndWithoutRoots()
         Assert.Equal("x = 3", Solve("2x+1=7", "="))
         Assert.Equal("No roots found", Solve("x=x+1", "="))
+        Assert.Equal("x = 1", Solve("2(x)+2(x)+2(x)+2(x)+2(x)=10", "="))
+        ' Newton's steps towards 0 pass values such as 1E-07.
+        Assert.Equal("x = 0", Solve("sin(x)=0", "="))
     End Sub
 
     <Fact>
@@ -115,5 +123,11 @@ Public Class MathsRuleTests
         Assert.Equal("-1 < x < 0 or x > 1", Solve("x^3-x>0", ">"))
         Assert.Equal("All real numbers", Solve("x^2>-1", ">"))
         Assert.Equal("Not solvable", Solve("1>2", ">"))
+        ' A region on the left, then one that spans the boundary at 0.
+        Assert.Equal("x < -2 or x > -1", Solve("x^2+3x+2>0", ">"))
+        Assert.Equal("x < -2 or x > -1", Solve("-x^2-3x-2<0", "<"))
+        ' True everywhere, with no root to be found.
+        Assert.Equal("All real numbers", Solve("2>1", ">"))
+        Assert.Equal("All real numbers", Solve("1<2", "<"))
     End Sub
 End Class
