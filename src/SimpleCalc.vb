@@ -114,7 +114,7 @@ Public Class SimpleCalc
     Dim r2 As Double
     Dim r3 As Double
     ''' <summary>
-    ''' The caret's line after substitutions. FindRoots_here reads it on the worker thread.
+    ''' The caret's line after substitutions. Timer1_Tick hands a copy of it to the worker.
     ''' </summary>
     Dim CacheCompute As String
     ''' <summary>
@@ -125,16 +125,17 @@ Public Class SimpleCalc
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
 
         If Me.Focused Or Question.Focused Then
-            CacheCompute = ReadThisLine()
+            Dim line As String = ReadThisLine()
             ' A derivative's "d(...,x=...)" and a "y=..." line hold an "=" but are answered live, in Question_SelectionChanged.
-            If (CacheCompute.Contains("=") Or CacheCompute.Contains(">") Or CacheCompute.Contains("<")) And Not CacheCompute.Contains("d(") And Not CacheCompute.Trim.StartsWith("y=") Then
+            If (line.Contains("=") Or line.Contains(">") Or line.Contains("<")) And Not line.Contains("d(") And Not line.Trim.StartsWith("y=") Then
                 If (LastStr = ReadThisLine()) Then Return
                 LastStr = ReadThisLine()
                 m.PauseNow = True
                 Try
                     ' RunWorkerAsync throws while the worker is still busy. Clearing LastStr lets
-                    ' the next tick retry.
-                    BackgroundWorker1.RunWorkerAsync()
+                    ' the next tick retry. The worker gets its own copy of CacheCompute, the line
+                    ' with saved answers and y put in by Question_SelectionChanged.
+                    BackgroundWorker1.RunWorkerAsync(CacheCompute)
                 Catch ex As Exception
                     LastStr = ""
                 End Try
@@ -155,10 +156,6 @@ Public Class SimpleCalc
     End Function
     Dim fr As Thread
     Private Sub me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
-        ' nfindroot and BackgroundWorker1_DoWork write to controls from worker threads and depend
-        ' on this switch being off.
-        Control.CheckForIllegalCrossThreadCalls = False
 
 
         Try
@@ -1114,7 +1111,7 @@ Public Class SimpleCalc
     ''' <summary>
     ''' Runs on BackgroundWorker1's thread. The relation is picked in the order "=", "&gt;", "&lt;".
     ''' </summary>
-    Sub FindRoots_here()
+    Sub FindRoots_here(ByVal CacheCompute As String)
         Try
 
             m.FindRoots(CacheCompute, 100, -100, 100, 100)
@@ -1127,8 +1124,9 @@ Public Class SimpleCalc
                 CacheStr = m.ReturnAllRootsFound("<")
             End If
 
-            answer.Text = CacheStr
+            Me.Invoke(Sub() answer.Text = CacheStr)
         Catch ex As Exception
+            Me.Invoke(Sub() answer.Text = "No roots found")
         End Try
     End Sub
     ''' <summary>
@@ -1712,32 +1710,42 @@ Public Class SimpleCalc
     End Sub
     Dim threadCount As Integer = 0
     Dim colorstring As String
+    ''' <summary>
+    ''' Runs on its own thread, and reaches the controls through Invoke, on the form's thread.
+    ''' </summary>
     Sub nfindroot()
-        Question.Visible = False
-        Dim indextostay As Integer = Question.SelectionStart
-        answer.Text = "Finding more roots now..."
+        Dim indextostay As Integer
+        Dim line As String = ""
+        Me.Invoke(Sub()
+                      Question.Visible = False
+                      indextostay = Question.SelectionStart
+                      line = Me.ReadThisLine(Question.Text, Question.SelectionStart)
+                      answer.Text = "Finding more roots now..."
+                  End Sub)
 
         Try
 
-            m.FindRoots(Me.ReadThisLine(Question.Text, Question.SelectionStart), 100, -1000, 1000, 30)
-            m.FindRoots(Me.ReadThisLine(Question.Text, Question.SelectionStart), 10, m.ReturnSpecialRoots(False), _
+            m.FindRoots(line, 100, -1000, 1000, 30)
+            m.FindRoots(line, 10, m.ReturnSpecialRoots(False), _
  m.ReturnSpecialRoots(True), 30)
             ' Here ">" and "<" are tested before "=", the reverse of FindRoots_here.
-            If Me.ReadThisLine(Question.Text, Question.SelectionStart).Contains(">") Then
+            If line.Contains(">") Then
                 CacheStr = m.ReturnAllRootsFound(">")
-            ElseIf Me.ReadThisLine(Question.Text, Question.SelectionStart).Contains("<") Then
+            ElseIf line.Contains("<") Then
                 CacheStr = m.ReturnAllRootsFound("<")
             Else
                 CacheStr = m.ReturnAllRootsFound("=")
             End If
-            answer.Text = CacheStr
+            Me.Invoke(Sub() answer.Text = CacheStr)
 
         Catch ex As Exception
-            answer.Text = "No roots found"
+            Me.Invoke(Sub() answer.Text = "No roots found")
         End Try
-        Question.Visible = True
-        Question.Select(indextostay, 0)
-        Question.Focus()
+        Me.Invoke(Sub()
+                      Question.Visible = True
+                      Question.Select(indextostay, 0)
+                      Question.Focus()
+                  End Sub)
     End Sub
 
     Private Sub Label2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -1827,8 +1835,8 @@ Public Class SimpleCalc
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        answer.Text = "Solving..."
-        FindRoots_here()
+        Me.Invoke(Sub() answer.Text = "Solving...")
+        FindRoots_here(e.Argument)
     End Sub
 
 

@@ -10,6 +10,8 @@ Public MustInherit Class CalcTest
 
     Protected Sub Start(Optional ByVal fresh As Boolean = True)
         If fresh Then Global.calc.My.MySettings.Default.Reset()
+        ' Every control call from another thread throws, as under a debugger.
+        Control.CheckForIllegalCrossThreadCalls = True
         f = New SimpleCalc
         f.Show()
         f.Activate()

@@ -118,6 +118,11 @@ Public Class JobTests
         Assert.Equal("x = 2 , -2", WaitFor("x ="))
         TypeLine("x^2>1")
         Assert.Equal("x < -1 or x > 1", WaitFor(" or "))
+        ' A saved answer in an equation is solved with its value.
+        TypeLine("9")
+        f.SendSave()
+        TypeLine("x^2=s0")
+        Assert.Equal("x = 3 , -3", WaitFor("x ="))
     End Sub
 
     <Fact>
