@@ -791,7 +791,7 @@ Public Class SimpleCalc
     ''' <summary>
     ''' Backspace removes a whole function name at once. The "arc" names are tested before "cos" and
     ''' the others because "arccos" also ends in "cos". Setting Backspace stops Question_TextChanged
-    ''' from adding the brackets back.
+    ''' from adding the brackets back, and Handled keeps the key from deleting one more character.
     ''' </summary>
     Private Sub Question_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Question.KeyPress
         Try
@@ -802,19 +802,24 @@ Public Class SimpleCalc
                 If s.EndsWith("arccos") Or s.EndsWith("arcsin") Or s.EndsWith("arctan") Then
                     Question.Select(Question.SelectionStart - 6, 6)
                     Question.SelectedText = ""
+                    e.Handled = True
                 ElseIf s.EndsWith("cos") Or s.EndsWith("sin") Or s.EndsWith("csc") Or s.EndsWith("cot") Or s.EndsWith("sec") Or s.EndsWith("log") Or s.EndsWith("max") Or s.EndsWith("min") Or s.EndsWith("rms") Or s.EndsWith("var") Or s.EndsWith("tan") Then
                     Question.Select(Question.SelectionStart - 3, 3)
                     Question.SelectedText = ""
+                    e.Handled = True
 
                 ElseIf s.EndsWith("ln") Or s.EndsWith("sd") Then
                     Question.Select(Question.SelectionStart - 2, 2)
                     Question.SelectedText = ""
+                    e.Handled = True
                 ElseIf s.EndsWith("quad") Or s.EndsWith("mean") Or s.EndsWith("sqrt") Then
                     Question.Select(Question.SelectionStart - 4, 4)
                     Question.SelectedText = ""
+                    e.Handled = True
                 ElseIf s.EndsWith("/") Then
                     Question.Select(Question.SelectionStart - 1, 1)
                     Question.SelectedText = ""
+                    e.Handled = True
                 End If
             Else
                 Backspace = False
@@ -1014,8 +1019,8 @@ Public Class SimpleCalc
             For i As Integer = 0 To Count - 1
                 CacheCompute = CacheCompute.Replace("s" & Count - 1 - i, ListView1.Items(Count - 1 - i).Tag)
             Next
-            ' y's text goes in without brackets, so with y = 1+2 the line "2*y" becomes "2*1+2".
-            CacheCompute = CacheCompute.Replace("y", y)
+            ' y's text goes in brackets, so with y = 1+2 the line "2*y" becomes "2*(1+2)".
+            CacheCompute = CacheCompute.Replace("y", "(" & y & ")")
 
 
             ' If the line, followed by a space, starts a line of My.Resources.Lovecode, that
@@ -1160,7 +1165,8 @@ Public Class SimpleCalc
     ''' "2*(-3)^2".
     ''' </summary>
     Function f(ByVal str As String, ByVal var As String, ByVal number As Double) As Double
-        For i As Integer = 0 To str.Length - 1
+        ' From the end, so an inserted "*" never moves a variable that is still to be checked.
+        For i As Integer = str.Length - 1 To 0 Step -1
             If i > 0 Then
                 If str.Chars(i) = var AndAlso (Char.IsDigit(str.Chars(i - 1)) Or str.Chars(i - 1) = "π") Then
                     str = str.Insert(i, "*")

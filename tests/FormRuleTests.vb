@@ -86,12 +86,17 @@ Public Class FormRuleTests
             TypeLine("2+" & name)
             Assert.Equal("2+" & name & "()", f.Question.Text.Trim)
             ' Backspace and Delete take the brackets away without their coming back.
-            Raise(f.Question, "OnKeyPress", New KeyPressEventArgs(Chr(8)))
+            Dim press As New KeyPressEventArgs(Chr(8))
+            Raise(f.Question, "OnKeyPress", press)
+            Assert.False(press.Handled)
             f.Question.Select(f.Question.SelectionStart - 1, 2)
             f.Question.SelectedText = ""
             Assert.Equal("2+" & name, f.Question.Text.Trim)
-            Raise(f.Question, "OnKeyPress", New KeyPressEventArgs(Chr(8)))
+            ' The name goes, and the key is handled, so Backspace deletes nothing more.
+            press = New KeyPressEventArgs(Chr(8))
+            Raise(f.Question, "OnKeyPress", press)
             Assert.Equal("2+", f.Question.Text.Trim)
+            Assert.True(press.Handled)
         Next
     End Sub
 

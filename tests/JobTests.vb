@@ -109,6 +109,9 @@ Public Class JobTests
         Assert.Equal("Set y= 5", f.answer.Text)
         TypeLine("2*y")
         Assert.Equal("10", f.answer.Text)
+        TypeLine("y=1+2")
+        TypeLine("2*y")
+        Assert.Equal("6", f.answer.Text)
     End Sub
 
     <Fact>
