@@ -18,6 +18,9 @@ Public Class SimpleCalc
     <StructLayout(LayoutKind.Explicit)>
     Structure MARGINS
         <FieldOffset(0)> Dim a1 As Integer
+        <FieldOffset(4)> Dim a2 As Integer
+        <FieldOffset(8)> Dim a3 As Integer
+        <FieldOffset(12)> Dim a4 As Integer
     End Structure
     'Hooks and events
     Delegate Function c(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
@@ -61,6 +64,7 @@ Public Class SimpleCalc
                 Me.WindowState = FormWindowState.Minimized
             End If
         End If
+        Return CallNextHookEx(_hookID, nCode, wParam, lParam)
     End Function
     '===================================================
 
@@ -616,7 +620,8 @@ Public Class SimpleCalc
             End If
             Backspace = False
         Catch ex As Exception
-
+            ' At the start of the text there is no value before the caret.
+            Question.SelectedText += "i"
         End Try
 
     End Sub
