@@ -17,39 +17,39 @@ Public Class SimpleCalc
     '----------------------------------------------
     <StructLayout(LayoutKind.Explicit)>
     Structure MARGINS
-        <FieldOffset(0)> Dim a1 As Integer
-        <FieldOffset(4)> Dim a2 As Integer
-        <FieldOffset(8)> Dim a3 As Integer
-        <FieldOffset(12)> Dim a4 As Integer
+        <FieldOffset(0)> Dim cxLeftWidth As Integer
+        <FieldOffset(4)> Dim cxRightWidth As Integer
+        <FieldOffset(8)> Dim cyTopHeight As Integer
+        <FieldOffset(12)> Dim cyBottomHeight As Integer
     End Structure
     'Hooks and events
-    Delegate Function c(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
+    Delegate Function LowLevelKeyboardProc(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
     ''' <summary>
     ''' The delegate is kept in a field for the form's lifetime. Native code holds only a function
     ''' pointer, so a delegate referenced nowhere else could be garbage-collected while the hook
     ''' still calls it.
     ''' </summary>
-    Dim thiswillreplacecurrentprocess As New c(AddressOf selfassigncommands)
+    Dim hookProc As New LowLevelKeyboardProc(AddressOf KeyboardHookProc)
     Private _hookID As IntPtr = IntPtr.Zero
 
     '-------------------------------------HOT KEYS-----------------------------------
-    Public Declare Auto Function SetWindowsHookEx Lib "user32.dll" (ByVal idHook As Integer, ByVal lpfn As c, ByVal hMod As IntPtr, ByVal dwThreadId As UInteger) As IntPtr
+    Public Declare Auto Function SetWindowsHookEx Lib "user32.dll" (ByVal idHook As Integer, ByVal lpfn As LowLevelKeyboardProc, ByVal hMod As IntPtr, ByVal dwThreadId As UInteger) As IntPtr
 
     Public Declare Auto Function UnhookWindowsHookEx Lib "user32.dll" (ByVal hhk As IntPtr) As IntPtr
 
     Public Declare Auto Function CallNextHookEx Lib "user32.dll" (ByVal hhk As IntPtr, ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
 
     <DllImport("dwmapi.dll")>
-    Public Shared Function DwmExtendFrameIntoClientArea(ByVal hWnd As IntPtr, ByRef pMarinset As MARGINS) As Integer
+    Public Shared Function DwmExtendFrameIntoClientArea(ByVal hWnd As IntPtr, ByRef pMarInset As MARGINS) As Integer
     End Function
 
     ''' <summary>
     ''' Low-level keyboard hook callback. It acts only when nCode is not negative and the message is
     ''' a key-down (&amp;H100, WM_KEYDOWN) of F9. It then toggles between minimised and restored.
     ''' </summary>
-    Public Function selfassigncommands(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
+    Public Function KeyboardHookProc(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
         ' lParam points to the hook's key structure, whose first Int32 is the virtual-key code.
-        Dim key As Object = CType(Marshal.ReadInt32(lParam), Keys)
+        Dim key As Keys = CType(Marshal.ReadInt32(lParam), Keys)
         If (nCode >= 0 And key = Keys.F9 And wParam = CType(&H100, IntPtr)) Then
             If (Me.WindowState = FormWindowState.Minimized) Then
                 ' StartMax is refreshed on every click in Question and at closing, so this uses
@@ -68,7 +68,7 @@ Public Class SimpleCalc
     End Function
     '===================================================
 
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub SimpleCalc_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         ' Releases the hook installed in me_Load.
         UnhookWindowsHookEx(_hookID)
     End Sub
@@ -166,13 +166,12 @@ Public Class SimpleCalc
 
 
             ' A margin of -1 asks DWM to extend the frame over the whole client area.
-            Dim mygly As New MARGINS With {.a1 = -1}
-            Dim formhandle As IntPtr = Me.Handle
+            Dim frameMargins As New MARGINS With {.cxLeftWidth = -1}
 
             ' This call has its own Try because it throws without dwmapi.dll or DWM, and the rest
             ' of the load must still run.
             Try
-                Dim res As Integer = DwmExtendFrameIntoClientArea(formhandle, mygly)
+                DwmExtendFrameIntoClientArea(Me.Handle, frameMargins)
             Catch ex As Exception
 
             End Try
@@ -180,7 +179,7 @@ Public Class SimpleCalc
             ' 13 is WH_KEYBOARD_LL. With thread id 0 the hook sees keys pressed in any
             ' application, which lets F9 restore the form while it is unfocused. Callbacks arrive
             ' through this thread's message loop.
-            _hookID = SetWindowsHookEx(13, thiswillreplacecurrentprocess, IntPtr.Zero, 0)
+            _hookID = SetWindowsHookEx(13, hookProc, IntPtr.Zero, 0)
 
             If IsNothing(My.Settings.Calcset) Then
                 My.Settings.Calcset = New System.Collections.Specialized.StringCollection
