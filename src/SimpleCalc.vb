@@ -100,7 +100,7 @@ Public Class SimpleCalc
     End Sub
     Dim m As New maths
     Dim y As String
-    Public DoingBlankets As Boolean = False
+    Public DoingBrackets As Boolean = False
     Dim LastStr As String = ""
     ''' <summary>
     ''' Set by backspace; it suppresses the auto-completion in Question_TextChanged.
@@ -547,17 +547,17 @@ Public Class SimpleCalc
         Return Char.IsDigit(chr) Or chr = "π" Or chr = "e"
     End Function
     ''' <summary>
-    ''' posn must be at least 1, since it inspects str(posn - 1). OrBlanket also counts ")" as a
+    ''' posn must be at least 1, since it inspects str(posn - 1). OrBracket also counts ")" as a
     ''' value.
     ''' </summary>
-    Public Function LeftIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBlanket As Boolean) As Boolean
+    Public Function LeftIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBracket As Boolean) As Boolean
 
         Dim chr As Char
         Dim s As String = str.Substring(posn - 1, 1)
         chr = s.Chars(0)
 
 
-        If Not OrBlanket Then
+        If Not OrBracket Then
             Return Char.IsDigit(chr) Or chr = "π" Or chr = "e" Or chr = "x" Or chr = "y"
         Else
             Return Char.IsDigit(chr) Or chr = "π" Or chr = "e" Or chr = ")" Or chr = "x" Or chr = "y"
@@ -961,9 +961,7 @@ Public Class SimpleCalc
     ''' Inserts "*" before each "s" that follows a value, ")", x or y, so "2s0" becomes "2*s0". c
     ''' shifts the queued positions by the insertions already made.
     ''' </summary>
-    Function EqualsAnyFunction(ByRef str As String) As Boolean
-
-        Dim index As Integer = 0
+    Function InsertTimesBeforeSavedAnswers(ByRef str As String) As Boolean
 
         Dim que As Queue = findall("s", str)
         Dim c As Integer = 0
@@ -980,10 +978,8 @@ Public Class SimpleCalc
         Loop
     End Function
 
-    Function EqualsAnyFunctionForY(ByRef str As String) As Boolean
+    Function InsertTimesBeforeY(ByRef str As String) As Boolean
 
-
-        Dim index As Integer = 0
 
         Dim que As Queue = findall("y", str)
         Dim c As Integer = 0
@@ -1006,7 +1002,7 @@ Public Class SimpleCalc
     Private Sub Question_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Question.SelectionChanged
         Try
 
-            If DoingBlankets Then Return
+            If DoingBrackets Then Return
             CacheCompute = ReadThisLine(Question.Text, Question.SelectionStart).Trim
             If CacheCompute.StartsWith("y=") Then
                 y = CacheCompute.Substring(2, CacheCompute.Length - 2).Trim
@@ -1015,8 +1011,8 @@ Public Class SimpleCalc
             End If
 
             Dim s As String = Question.Text.Substring(0, Question.SelectionStart)
-            EqualsAnyFunction(CacheCompute)
-            EqualsAnyFunctionForY(CacheCompute)
+            InsertTimesBeforeSavedAnswers(CacheCompute)
+            InsertTimesBeforeY(CacheCompute)
 
             ' Substitution goes from the highest index down, so "s12" is replaced before "s1"
             ' could match its first two characters.
@@ -1374,7 +1370,7 @@ Public Class SimpleCalc
 
             ' While this is set, Question_SelectionChanged returns at once, so the caret moves and
             ' Rtf swaps below never evaluate half-built text.
-            DoingBlankets = True
+            DoingBrackets = True
             answer.Focus()
 
 
@@ -1504,7 +1500,7 @@ Public Class SimpleCalc
         End Try
 
         ' This is reset outside the Try, so a failed rewrite never leaves evaluation switched off.
-        DoingBlankets = False
+        DoingBrackets = False
         Question.Focus()
     End Sub
     ''' <summary>

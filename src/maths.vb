@@ -19,7 +19,7 @@ Public Class maths
     ''' </summary>
     Public radian As Boolean
     ''' <summary>
-    ''' Names before which EqualsAnyFunction inserts an implicit "*".
+    ''' Names before which InsertTimesBeforeFunctions inserts an implicit "*".
     ''' </summary>
     Dim flist() As String = {"sin", "mean", "rms", "var", "sd", "min", "max", "cos", "tan" _
                              , "arcsin", "arccos", "arctan", "csc", "sec", "cot", "ln" _
@@ -57,17 +57,15 @@ Public Class maths
     ''' "2sin(30)" becomes "2*sin(30)". loc shifts the stored indices by the number of "*" already
     ''' inserted. Always returns True.
     ''' </summary>
-    Public Function EqualsAnyFunction(ByRef str As String) As Boolean
+    Public Function InsertTimesBeforeFunctions(ByRef str As String) As Boolean
         Dim loc As Integer
-        Dim _Q As Queue(Of String)
-        Dim _number As Integer
+        Dim positions As Queue(Of String)
         For i As Integer = 0 To flist.Length - 1
-            _number = 0
-            _Q = findall(flist(i), str)
+            positions = findall(flist(i), str)
             loc = 0
-            While _Q.Count <> 0
-                Dim n As Integer = CDbl(_Q.Peek) + loc
-                _Q.Dequeue()
+            While positions.Count <> 0
+                Dim n As Integer = CDbl(positions.Peek) + loc
+                positions.Dequeue()
                 If n > 0 AndAlso LeftIsNumber(str, n, True) Then
                     str = str.Insert(n, "*")
                     loc += 1
@@ -81,25 +79,24 @@ Public Class maths
     ''' Inserts "*" after ")" or "x" when a digit, π or e follows: "(2)3" becomes "(2)*3" and "x2"
     ''' becomes "x*2". Always returns True.
     ''' </summary>
-    Public Function EqualsAnyFunctionForRightBlanket(ByRef str As String) As Boolean
+    Public Function InsertTimesAfterBracketsAndX(ByRef str As String) As Boolean
         Dim loc As Integer
-        Dim _Q As Queue(Of String)
-        Dim _number As Integer = 0
-        _Q = findall(")", str)
+        Dim positions As Queue(Of String)
+        positions = findall(")", str)
         loc = 0
-        While _Q.Count <> 0
-            Dim n As Integer = CDbl(_Q.Peek) + loc
-            _Q.Dequeue()
+        While positions.Count <> 0
+            Dim n As Integer = CDbl(positions.Peek) + loc
+            positions.Dequeue()
             If n > 0 AndAlso n < str.Length AndAlso RightIsNumber(str, n, False) Then
                 str = str.Insert(n + 1, "*")
                 loc += 1
             End If
         End While
-        _Q = findall("x", str)
+        positions = findall("x", str)
         loc = 0
-        While _Q.Count <> 0
-            Dim n As Integer = CDbl(_Q.Peek) + loc
-            _Q.Dequeue()
+        While positions.Count <> 0
+            Dim n As Integer = CDbl(positions.Peek) + loc
+            positions.Dequeue()
             If n > 0 AndAlso n < str.Length AndAlso RightIsNumber(str, n, False) Then
                 str = str.Insert(n + 1, "*")
                 loc += 1
@@ -335,8 +332,8 @@ notthering:
     ''' </summary>
     Public Sub Evaluate(ByVal text As String)
         Stack1.Clear()
-        Dim s1As As Integer = Count(text, "(")  'number of left blanket
-        Dim s2As As Integer = Count(text, ")")  'number of right blanket
+        Dim lefts As Integer = Count(text, "(")  'number of left brackets
+        Dim rights As Integer = Count(text, ")")  'number of right brackets
         text = text.Trim
 
         text = text.Replace("(-", "(0-")
@@ -359,13 +356,13 @@ notthering:
         ' "-5+2" becomes "0-5+2", because every operator needs a left operand.
         If text.StartsWith("-") Then text = text.Insert(0, "0")
         ' Missing ")" are appended at the end: "(2+3" becomes "(2+3)".
-        While s1As > s2As
+        While lefts > rights
             text &= ")"
-            s2As += 1
+            rights += 1
         End While
-        While s2As < s1As
+        While rights < lefts
             text = "(" & text
-            s1As += 1
+            lefts += 1
         End While
         For k As Integer = text.Length - 1 To 0 Step -1
             ' Implicit multiplication before "(": "2(3)" becomes "2*(3)". The loop runs from the
@@ -375,17 +372,17 @@ notthering:
             End If
         Next
 
-        s1As = Count(text, "[")  'number of left blanket
-        s2As = Count(text, "]")  'number of right blanket
+        lefts = Count(text, "[")  'number of left brackets
+        rights = Count(text, "]")  'number of right brackets
         ' Square brackets are closed as well, because result() needs a "]" after each statistics
         ' call.
-        While s1As > s2As
+        While lefts > rights
             text &= "]"
-            s2As += 1
+            rights += 1
         End While
 
-        EqualsAnyFunction(text)
-        EqualsAnyFunctionForRightBlanket(text)
+        InsertTimesBeforeFunctions(text)
+        InsertTimesAfterBracketsAndX(text)
 #Region "under construction"
         Console.WriteLine(text)
         'Functions of statistics
@@ -628,23 +625,23 @@ notthere:
         Return Evaluate_Postfix()
     End Function
     ''' <summary>
-    ''' Tests the character before posn, so posn must be at least 1. OrBlanket also accepts ")".
+    ''' Tests the character before posn, so posn must be at least 1. OrBracket also accepts ")".
     ''' </summary>
-    Public Function LeftIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBlanket As Boolean) As Boolean
-        Dim Rightc As Char = str.Substring(posn - 1, 1)(0)
-        If Not OrBlanket Then
-            Return Char.IsDigit(Rightc) Or Rightc = "π" Or Rightc = "e" Or Rightc = "x" Or Rightc = "y"
+    Public Function LeftIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBracket As Boolean) As Boolean
+        Dim Leftc As Char = str.Substring(posn - 1, 1)(0)
+        If Not OrBracket Then
+            Return Char.IsDigit(Leftc) Or Leftc = "π" Or Leftc = "e" Or Leftc = "x" Or Leftc = "y"
         Else
-            Return Char.IsDigit(Rightc) Or Rightc = "π" Or Rightc = "e" Or Rightc = "x" Or Rightc = "y" Or Rightc = ")"
+            Return Char.IsDigit(Leftc) Or Leftc = "π" Or Leftc = "e" Or Leftc = "x" Or Leftc = "y" Or Leftc = ")"
         End If
     End Function
     ''' <summary>
     ''' Tests the character after posn. Returns False when posn is at or past the last character.
     ''' </summary>
-    Public Function RightIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBlanket As Boolean) As Boolean
+    Public Function RightIsNumber(ByVal str As String, ByVal posn As Integer, ByVal OrBracket As Boolean) As Boolean
         If posn >= str.Length - 1 Then Return False
         Dim Rightc As Char = str.Substring(posn + 1, 1)(0)
-        If Not OrBlanket Then
+        If Not OrBracket Then
             Return Char.IsDigit(Rightc) Or Rightc = "π" Or Rightc = "e"
         Else
             Return Char.IsDigit(Rightc) Or Rightc = "π" Or Rightc = "e" Or Rightc = ")"
@@ -794,8 +791,8 @@ notthere:
             End If
         Next
 
-        EqualsAnyFunction(text)
-        EqualsAnyFunctionForRightBlanket(text)
+        InsertTimesBeforeFunctions(text)
+        InsertTimesAfterBracketsAndX(text)
 #Region "special Char"
         'special characters
         text = text.Replace(vbLf, "")
