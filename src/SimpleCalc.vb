@@ -374,51 +374,51 @@ Public Class SimpleCalc
         ElseIf Not e.Control And Not e.Shift Then
             Select Case e.KeyCode
                 Case Keys.S
-                    A(0)
+                    LetterTyped(0)
                 Case Keys.A
-                    A(1)
+                    LetterTyped(1)
                 Case Keys.C
-                    A(2)
+                    LetterTyped(2)
                 Case Keys.E
-                    A(3)
+                    LetterTyped(3)
                 Case Keys.M
-                    A(4)
+                    LetterTyped(4)
                 Case Keys.R
-                    A(5)
+                    LetterTyped(5)
                 Case Keys.Q
-                    A(6)
+                    LetterTyped(6)
                 Case Keys.T
-                    A(7)
+                    LetterTyped(7)
                 Case Keys.L
-                    A(8)
+                    LetterTyped(8)
                 Case Keys.P
-                    A(9)
+                    LetterTyped(9)
                 Case Keys.D0
-                    B(0)
+                    DigitTyped(0)
                 Case Keys.D1, Keys.NumPad1
-                    B(1)
+                    DigitTyped(1)
                 Case Keys.D2, Keys.NumPad2
-                    B(2)
+                    DigitTyped(2)
                 Case Keys.D3, Keys.NumPad3
-                    B(3)
+                    DigitTyped(3)
                 Case Keys.D4, Keys.NumPad4
-                    B(4)
+                    DigitTyped(4)
                 Case Keys.D5, Keys.NumPad5
-                    B(5)
+                    DigitTyped(5)
                 Case Keys.D6, Keys.NumPad6
-                    B(6)
+                    DigitTyped(6)
                 Case Keys.D7, Keys.NumPad7
-                    B(7)
+                    DigitTyped(7)
                 Case Keys.D8, Keys.NumPad8
-                    B(8)
+                    DigitTyped(8)
                 Case Keys.D9, Keys.NumPad9
-                    B(9)
+                    DigitTyped(9)
                 Case Keys.NumPad0
-                    B(0)
+                    DigitTyped(0)
                 Case Keys.Subtract
 
                 Case Keys.X
-                    A(1)
+                    LetterTyped(1)
                 Case Keys.F2
                     e.Handled = True
                     e.SuppressKeyPress = True
@@ -427,10 +427,10 @@ Public Class SimpleCalc
 
                     e.Handled = True
                     e.SuppressKeyPress = True
-                    Me.E()
+                    InsertPoint()
 
                 Case Keys.I, Keys.F4
-                    D()
+                    InsertPowerOrI()
                     e.Handled = True
                     e.SuppressKeyPress = True
 
@@ -462,7 +462,7 @@ Public Class SimpleCalc
                     e.SuppressKeyPress = True
 
                 Case Keys.Space
-                    inserts()
+                    InsertNewestAnswer()
                     e.Handled = True
                     e.SuppressKeyPress = True
                 Case Else
@@ -513,7 +513,7 @@ Public Class SimpleCalc
     ''' Types a reference to the newest saved answer: with Count = 3 it inserts "s2". Nothing
     ''' happens while the list is empty.
     ''' </summary>
-    Public Sub inserts()
+    Public Sub InsertNewestAnswer()
         If Count > 0 Then
             Question.SelectedText = "s" & (Count - 1)
         End If
@@ -563,7 +563,7 @@ Public Class SimpleCalc
             Return Char.IsDigit(chr) Or chr = "π" Or chr = "e" Or chr = ")" Or chr = "x" Or chr = "y"
         End If
     End Function
-    Public Sub A(ByVal str As String)
+    Public Sub LetterTyped(ByVal str As String)
 
 
         Try
@@ -584,7 +584,7 @@ Public Class SimpleCalc
     ''' A digit typed after ")" gets "*" first, so "(2+3)" followed by 4 becomes "(2+3)*4". The key
     ''' is not suppressed, so it still types the digit.
     ''' </summary>
-    Public Sub B(ByVal str As String)
+    Public Sub DigitTyped(ByVal str As String)
         Try
 
             Dim chr As Char
@@ -605,14 +605,14 @@ Public Class SimpleCalc
     ''' <summary>
     ''' After a value this inserts "^()" with the caret inside; otherwise it types "i".
     ''' </summary>
-    Public Sub D()
+    Public Sub InsertPowerOrI()
         Try
             Dim chr As Char
             Dim s As String = Question.Text.Substring(Question.SelectionStart - 1, 1)
 
 
             chr = s.Chars(0)
-            If Char.IsDigit(chr) Or chr = "e" Or chr = "π" Or chr = ")" Or chr = "x" Or chr = "x" Or chr = "y" Then
+            If Char.IsDigit(chr) Or chr = "e" Or chr = "π" Or chr = ")" Or chr = "x" Or chr = "y" Then
                 InsertLeft(True, "^")
             Else
                 Question.SelectedText += "i"
@@ -628,7 +628,7 @@ Public Class SimpleCalc
     ''' Types "." after a digit, π or e, and "0." at the start or after an operator. After ")" it
     ''' types "*0.", so "(2)" becomes "(2)*0.".
     ''' </summary>
-    Public Sub E()
+    Public Sub InsertPoint()
 
         Try
             If Not LeftIsNumber() Then
@@ -950,11 +950,9 @@ Public Class SimpleCalc
     ''' Returns the text between the first findstr and the first ")" in the whole string (InStr is
     ''' 1-based). For "quad(1,-3,2)" index1 = 1 and index2 = 12, giving "1,-3,2".
     ''' </summary>
-    Function result(ByRef findstr As String, ByRef mainstring As String, ByRef start As Integer) As String
-        Dim findstr2 As String = findstr
-        Dim stop2 As String = ")"
-        Dim index1 As Integer = InStr(mainstring, findstr2)
-        Dim index2 As Integer = InStr(mainstring, stop2)
+    Function ArgumentsOf(ByRef findstr As String, ByRef mainstring As String, ByRef start As Integer) As String
+        Dim index1 As Integer = InStr(mainstring, findstr)
+        Dim index2 As Integer = InStr(mainstring, ")")
         Return mainstring.Substring(index1 + findstr.Length - 1, index2 - (index1 + findstr.Length))
     End Function
     ''' <summary>
@@ -1036,15 +1034,12 @@ Public Class SimpleCalc
             Dim r As String
 
             If CacheCompute.Contains("quad") Then
-                Dim i As String
                 Dim a As Double
                 Dim b As Double
                 Dim c As Double
                 Dim discriminant As Double
 
-                i = CacheCompute
-
-                s = result("quad(", i, 0)
+                s = ArgumentsOf("quad(", CacheCompute, 0)
                 Dim strarr = s.Split(",")
                 a = m.Eva(strarr(0), True)
                 b = m.Eva(strarr(1), True)
@@ -1058,10 +1053,9 @@ Public Class SimpleCalc
                     CacheStr = r1 & " or " & r2
                     r = "Roots: " & r1 & " or " & r2
                 Else
-                    Dim replace As Double = -discriminant
                     r1 = (-b) / (2 * a)
 
-                    r3 = ((replace) ^ (0.5)) / (2 * a)
+                    r3 = ((-discriminant) ^ (0.5)) / (2 * a)
 
                     s = "Unreal roots: " & r1 & "+" & r3 & "i , " & r1 & "-" & r3 & "i"
                     CacheStr = r1 & "+" & r3 & "i or " & r1 & "-" & r3 & "i"
@@ -1711,7 +1705,7 @@ Public Class SimpleCalc
 
     Private Sub Button4_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button4.Click
         ' The search runs on its own thread, and Question stays hidden until it ends.
-        Dim workerthread As New System.Threading.Thread(AddressOf nfindroot)
+        Dim workerthread As New System.Threading.Thread(AddressOf FindMoreRoots)
         workerthread.Start()
     End Sub
     Dim threadCount As Integer = 0
@@ -1719,7 +1713,7 @@ Public Class SimpleCalc
     ''' <summary>
     ''' Runs on its own thread, and reaches the controls through Invoke, on the form's thread.
     ''' </summary>
-    Sub nfindroot()
+    Sub FindMoreRoots()
         Dim indextostay As Integer
         Dim line As String = ""
         Me.Invoke(Sub()
