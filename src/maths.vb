@@ -121,16 +121,16 @@ Public Class maths
             j = str.IndexOfAny(c, lastChar)
             If j > str.Length Or j < 0 Then Exit For
             ' A leading "." gains a "0" so that CChar sees a digit: ".5" becomes "0.5".
-            Infix(Me.j) = ReturnNonZero(str.Substring(lastChar, j - lastChar))
+            Infix(Me.j) = WithLeadingZero(str.Substring(lastChar, j - lastChar))
             Me.j += 1
             lastChar = j + 1
             Infix(Me.j) = str.Substring(j, 1)
             Me.j += 1
         Next
-        Infix(Me.j) = ReturnNonZero(str.Substring(lastChar, (str.Length - lastChar)).Trim)
+        Infix(Me.j) = WithLeadingZero(str.Substring(lastChar, (str.Length - lastChar)).Trim)
     End Sub
 
-    Public Function ReturnNonZero(ByVal str As String)
+    Public Function WithLeadingZero(ByVal str As String)
         If str.StartsWith(".") Then
             Return "0" & str
         Else
@@ -169,57 +169,57 @@ Public Class maths
                     If radian Then
                         Answer = Math.Cos(CDbl(TakeOne))
                     Else
-                        ' 57.29577951308232 is 180/π. It converts degrees to radians here and
+                        ' DegreesPerRadian is 180/π. It converts degrees to radians here and
                         ' radians back to degrees after the inverse functions.
-                        Answer = Math.Cos(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = Math.Cos(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "s") Then
                     If radian Then
                         Answer = Math.Sin(CDbl(TakeOne))
                     Else
-                        Answer = Math.Sin(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = Math.Sin(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "t") Then
                     If radian Then
                         Answer = Math.Tan(CDbl(TakeOne))
                     Else
-                        Answer = Math.Tan(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = Math.Tan(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "v") Then
                     If radian Then
-                        Answer = CDbl(1) / Math.Cos(CDbl(TakeOne))
+                        Answer = 1 / Math.Cos(CDbl(TakeOne))
                     Else
-                        Answer = CDbl(1) / Math.Cos(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = 1 / Math.Cos(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "b") Then
                     If radian Then
-                        Answer = CDbl(1) / Math.Sin(CDbl(TakeOne))
+                        Answer = 1 / Math.Sin(CDbl(TakeOne))
                     Else
-                        Answer = CDbl(1) / Math.Sin(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = 1 / Math.Sin(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "n") Then
                     If radian Then
-                        Answer = CDbl(1) / Math.Tan(CDbl(TakeOne))
+                        Answer = 1 / Math.Tan(CDbl(TakeOne))
                     Else
-                        Answer = CDbl(1) / Math.Tan(CDbl(TakeOne) / 57.29577951308232)
+                        Answer = 1 / Math.Tan(CDbl(TakeOne) / DegreesPerRadian)
                     End If
                 ElseIf (Ch = "q") Then
                     If radian Then
                         Answer = Math.Asin(CDbl(TakeOne))
                     Else
-                        Answer = Math.Asin(CDbl(TakeOne)) * 57.29577951308232
+                        Answer = Math.Asin(CDbl(TakeOne)) * DegreesPerRadian
                     End If
                 ElseIf (Ch = "w") Then
                     If radian Then
                         Answer = Math.Acos(CDbl(TakeOne))
                     Else
-                        Answer = Math.Acos(CDbl(TakeOne)) * 57.29577951308232
+                        Answer = Math.Acos(CDbl(TakeOne)) * DegreesPerRadian
                     End If
                 ElseIf (Ch = "r") Then
                     If radian Then
                         Answer = Math.Atan(CDbl(TakeOne))
                     Else
-                        Answer = Math.Atan(CDbl(TakeOne)) * 57.29577951308232
+                        Answer = Math.Atan(CDbl(TakeOne)) * DegreesPerRadian
                     End If
                 ElseIf (Ch = "l") Then
                     ' Dividing by ln 10 gives the base-10 log; "y" is the natural log.
@@ -266,7 +266,7 @@ Public Class maths
     ''' back to the whole string. LastIndex is set just past findstrend. findstrend must follow
     ''' findstr, otherwise Substring throws.
     ''' </summary>
-    Public Function result(ByRef findstr As String, ByRef findstrend As String, ByRef mainstring As String, ByRef start As Integer) As String
+    Public Function TextBetween(ByRef findstr As String, ByRef findstrend As String, ByRef mainstring As String, ByRef start As Integer) As String
         Dim start2 As Integer = mainstring.IndexOf(findstr, start)
         If start2 < 0 Then start2 = mainstring.IndexOf(findstr)
         Dim end2 As Integer = mainstring.IndexOf(findstrend, start2 + findstr.Length)
@@ -297,7 +297,7 @@ Public Class maths
 ' A ")" met with an empty stack is skipped.
 reget:
                     If Stack1.Count = 0 Then
-                        GoTo notthering
+                        GoTo skipToken
                     End If
                     NextChar = Stack1.Pop()
                     If Not NextChar = "(" Then
@@ -316,7 +316,7 @@ reget:
                     Stack1.Push(CStr(Ch))
                 End If
             End If
-notthering:
+skipToken:
         Next
         ' The bound is read once when the loop starts, so popping inside it still drains every
         ' operator left on the stack.
@@ -374,8 +374,8 @@ notthering:
 
         lefts = Count(text, "[")  'number of left brackets
         rights = Count(text, "]")  'number of right brackets
-        ' Square brackets are closed as well, because result() needs a "]" after each statistics
-        ' call.
+        ' Square brackets are closed as well, because TextBetween() needs a "]" after each
+        ' statistics call.
         While lefts > rights
             text &= "]"
             rights += 1
@@ -394,7 +394,7 @@ notthering:
         ' is cleared and refilled below.
         While text.Contains("mean")
             LastIndex = 1
-            maxstr = result("mean[", "]", text, LastIndex)
+            maxstr = TextBetween("mean[", "]", text, LastIndex)
             data = maxstr.Split(",")
             num = data.Length
             ' The signs were normalized above, so the mean goes in behind a 0, as "(0-2)" for -2
@@ -405,7 +405,7 @@ notthering:
         ' rms[3,4] = ((9+16)/2)^0.5 ≈ 3.5355.
         While text.Contains("rms")
             LastIndex = 1
-            minstr = result("rms[", "]", text, LastIndex)
+            minstr = TextBetween("rms[", "]", text, LastIndex)
             data = minstr.Split(",")
             number = data.Length
             text = text.Replace("rms[" & minstr & "]", CStr((sumsq(data, 0) / number) ^ 0.5))
@@ -415,7 +415,7 @@ notthering:
         ' squared deviations are 1+0+1 = 2, and the result is 2/3.
         While text.Contains("var")
             LastIndex = 1
-            diffString = result("var[", "]", text, LastIndex)
+            diffString = TextBetween("var[", "]", text, LastIndex)
             data = diffString.Split(",")
             number = data.Length
             Dim number1, number2 As Double
@@ -427,7 +427,7 @@ notthering:
 
         While text.Contains("sd")
             LastIndex = 1
-            numberstr = result("sd[", "]", text, LastIndex)
+            numberstr = TextBetween("sd[", "]", text, LastIndex)
             _str = numberstr.Split(",")
             number = _str.Length
             Dim number1, number2 As Double
@@ -439,14 +439,14 @@ notthering:
 
         While text.Contains("max")
             LastIndex = 1
-            maxstr = result("max[", "]", text, LastIndex)
+            maxstr = TextBetween("max[", "]", text, LastIndex)
             data = maxstr.Split(",")
             text = text.Replace("max[" & maxstr & "]", Me.Max(data))
         End While
 
         While text.Contains("min")
             LastIndex = 1
-            minstr = result("min[", "]", text, LastIndex)
+            minstr = TextBetween("min[", "]", text, LastIndex)
             data = minstr.Split(",")
             text = text.Replace("min[" & minstr & "]", Me.Min(data))
         End While
@@ -505,7 +505,7 @@ notthering:
                 ElseIf Ch = ")" Then
 reget:
                     If Stack1.Count = 0 Then
-                        GoTo notthere
+                        GoTo skipToken
                     End If
                     NextChar = Stack1.Pop()
                     If Not NextChar = "(" Then
@@ -521,7 +521,7 @@ reget:
                     Stack1.Push(CStr(Ch))
                 End If
             End If
-notthere:
+skipToken:
         Next
         ' The bound is read once when the loop starts, so popping inside it still drains every
         ' operator left on the stack.
@@ -566,10 +566,10 @@ notthere:
         End If
     End Function
     ''' <summary>
-    ''' Factorial: frac(5) = 120 and frac(0) = 1, and negative values also return 1. Long overflows
+    ''' Factorial(5) = 120 and Factorial(0) = 1, and negative values also return 1. Long overflows
     ''' above 20!, which throws OverflowException.
     ''' </summary>
-    Public Function frac(ByRef value As Long) As Long
+    Public Function Factorial(ByRef value As Long) As Long
         If value = 0 Then Return 1
         Dim result As Long = 1
         For i As Long = 1 To value
@@ -604,7 +604,7 @@ notthere:
         Return result
     End Function
 
-    Private Const r = 57.29577951308232
+    Private Const DegreesPerRadian = 57.29577951308232
     ''' <summary>
     ''' Returns a fraction string when ReturnFraction is set. Otherwise it returns the value,
     ''' rounded to 9 decimals when Corr is True.
