@@ -243,16 +243,16 @@ Public Class SimpleCalc
 
             ' Entry 0 stays empty (auto) and entry 1 is white for plain text. The loop adds
             ' MAXCOLOR + 1 = 21 random colours as entries 2 to 22, and they change on each launch.
-            Dim ab As String = "{\colortbl;\red255\green255\blue255;"
+            Dim colorTable As String = "{\colortbl;\red255\green255\blue255;"
 
             Dim d As Color
             For i = 0 To MAXCOLOR
                 d = GenerateColor()
 
-                ab += "\red" & d.R & "\green" & d.G & "\blue" & d.B & ";"
+                colorTable += "\red" & d.R & "\green" & d.G & "\blue" & d.B & ";"
             Next
-            ab += "}"
-            colorstring = ab
+            colorTable += "}"
+            colorstring = colorTable
             ' The saved document still carries the previous table. Swapping it (from "{\colortb"
             ' up to the first ";}") keeps every \cfN index valid.
             Question.Rtf = ReadRtf().Replace(ThingsInside("{\colortb", ";}", ReadRtf(), True), colorstring)
@@ -1330,20 +1330,20 @@ Public Class SimpleCalc
     ''' least one draw.
     ''' </summary>
     Public Function GenerateColor() As Color
-        Dim col As Integer
-        col = 0
-        Dim col2, col3 As Integer
-        col2 = 0
-        col3 = 0
-        Do While (col < 30 And col2 < 30 And col3 < 30) Or (col > 200 And col2 > 200 And col3 > 200)
+        Dim red As Integer
+        red = 0
+        Dim green, blue As Integer
+        green = 0
+        blue = 0
+        Do While (red < 30 And green < 30 And blue < 30) Or (red > 200 And green > 200 And blue > 200)
             ' Random.Next excludes its upper bound, so each part is 0 to 254.
-            col = GetRandom(0, 255)
-            col2 = GetRandom(0, 255)
-            col3 = GetRandom(0, 255)
+            red = GetRandom(0, 255)
+            green = GetRandom(0, 255)
+            blue = GetRandom(0, 255)
 
         Loop
 
-        Return Color.FromArgb(col, col2, col3)
+        Return Color.FromArgb(red, green, blue)
     End Function
     Function GetRandom(ByVal Min As Integer, ByVal Max As Integer) As Integer
         ' by making Generator static, we preserve the same instance '
@@ -1369,35 +1369,35 @@ Public Class SimpleCalc
 
 
             Dim IndexToRestore As Integer = Question.SelectionStart
-            Dim order As Double = Question.ZoomFactor
+            Dim zoom As Double = Question.ZoomFactor
             Dim t As String
             t = ReadRtf()
             Dim i As Integer
             Dim s2 As String = ""
             Dim s1 As String
 
-            Dim mm1, mm2 As Integer
-            mm1 = 0
-            mm2 = 0
+            Dim segmentStart, segmentEnd As Integer
+            segmentStart = 0
+            segmentEnd = 0
             For i = 0 To MAXCOLOR
                 ' Only removes tags \cf0 to \cf20 that are followed by a space, which is the form
                 ' this method and NewFile write.
                 t = t.Replace("\cf" & MAXCOLOR - i & " ", "")
             Next
-            Dim mmm1 As Integer
-            mmm1 = 0
+            Dim inserted As Integer
+            inserted = 0
             ' Each segment runs from one \par to the next. IndexOf also stops at control words
             ' that begin with \par, such as \pard, so the header segment is recognised below by
             ' containing "\pard".
-            While t.IndexOf(nl, mm1 + 1) <> -1
-                mm2 = t.IndexOf(nl, mm1 + 1)
-                s1 = t.Substring(mm1, mm2 - mm1)
-                mmm1 = 0
+            While t.IndexOf(nl, segmentStart + 1) <> -1
+                segmentEnd = t.IndexOf(nl, segmentStart + 1)
+                s1 = t.Substring(segmentStart, segmentEnd - segmentStart)
+                inserted = 0
                 Dim que As Queue = findall("(", s1)
                 Do While que.Count <> 0
-                    ' Positions come from s1 before any insertion. mmm1 adds the length of the
+                    ' Positions come from s1 before any insertion. inserted adds the length of the
                     ' tags already inserted, so each position still lands on its bracket.
-                    Dim posn As Integer = que.Peek + mmm1
+                    Dim posn As Integer = que.Peek + inserted
                     que.Dequeue()
 
                     If posn > s1.Length Then
@@ -1419,15 +1419,15 @@ Public Class SimpleCalc
                     ' deep keeps the surrounding colour.
                     If (IndextoChoose < 19 And IndextoChoose >= 1) Then
                         s1 = s1.Insert(posn, "\cf" & IndextoChoose & " ")
-                        mmm1 += ("\cf" & IndextoChoose & " ").Length
+                        inserted += ("\cf" & IndextoChoose & " ").Length
                     End If
 
                 Loop
-                mmm1 = 0
+                inserted = 0
 
                 Dim que2 As Queue = findall(")", s1)
                 Do While que2.Count <> 0
-                    Dim posn As Integer = que2.Peek + mmm1
+                    Dim posn As Integer = que2.Peek + inserted
 
                     Dim c As Integer
                     Dim ct As Integer
@@ -1443,7 +1443,7 @@ Public Class SimpleCalc
                     If CountOf(s1.Substring(0, posn), "(") - CountOf(s1.Substring(0, posn), ")") <= 1 Then
 
                         s1 = s1.Insert(posn + 1, "\cf1 ")
-                        mmm1 += "\cf1 ".Length
+                        inserted += "\cf1 ".Length
 
                     ElseIf (IndextoChoose < MAXCOLOR And IndextoChoose >= 1) Then
 
@@ -1455,12 +1455,12 @@ Public Class SimpleCalc
 
 
                             s1 = s1.Insert(posn + ("\cf" & IndextoChoose & " ").Length + 1, "\cf" & (IndextoChoose - 1) & " ")
-                            mmm1 += ("\cf" & (IndextoChoose - 1) & " ").Length
+                            inserted += ("\cf" & (IndextoChoose - 1) & " ").Length
 
                         End If
 
 
-                        mmm1 += ("\cf" & IndextoChoose & " ").Length
+                        inserted += ("\cf" & IndextoChoose & " ").Length
 
                     End If
 
@@ -1475,7 +1475,7 @@ Public Class SimpleCalc
                 End If
 
                 s2 += s1
-                mm1 = mm2
+                segmentStart = segmentEnd
             End While
             ' Puts this session's colorstring in place of the table, so the indexes above map to
             ' the current colours.
@@ -1486,7 +1486,7 @@ Public Class SimpleCalc
             ' Setting 1 first makes the next assignment a real change, so the saved zoom is
             ' applied again to the new content.
             Question.ZoomFactor = 1
-            Question.ZoomFactor = order
+            Question.ZoomFactor = zoom
             s2 = Nothing
             s1 = Nothing
         Catch ex As Exception
