@@ -383,7 +383,7 @@ skipToken:
 
         InsertTimesBeforeFunctions(text)
         InsertTimesAfterBracketsAndX(text)
-#Region "under construction"
+#Region "statistics"
         Console.WriteLine(text)
         'Functions of statistics
         Dim data(), maxstr, minstr, diffString, numberstr, _str() As String
@@ -869,7 +869,6 @@ skipToken:
         End While
         ls = Formalize(ls)
         rs = Formalize(rs)
-        'ls & rs ok
 
         cs = ls & "-(" & rs & ")"
         Dim p As Double = 1
@@ -1447,10 +1446,5 @@ skipToken:
         Return (W1 + W2 + W3) / _delta ^ 2
 
     End Function
-
-#Region "statistics"
-
-#End Region
-
 
 End Class
